@@ -42,8 +42,11 @@ Public Class Form1x
         For ii = 0 To 16
             FileCopy(TextBox1.Text + "\" + pb3a(ii), TextBox2.Text + "\" + pb3a(ii))
         Next ii
+        For Each sub1 As String In {"\mnistdatar", "\caltechdatar", "\cifardatar"}
+            If System.IO.Directory.Exists(TextBox2.Text + sub1) = False Then MkDir(TextBox2.Text + sub1)
+        Next
         For ii = 17 To 18
-            ' Subfolders are not created here; a missing one goes to err00.
+            ' The subfolders were created above.
             FileCopy(TextBox1.Text + "\" + pb3a(ii), TextBox2.Text + "\mnistdatar\" + pb3a(ii))
         Next ii
 

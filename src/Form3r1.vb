@@ -131,12 +131,14 @@ Public Class Form3r1
         ' soufuku picks the tick mode: 0 polls inputs, 1 runs usbauto, 2 replays the loaded file.
         If soufuku = 0 Then
             Call ad()
+            Call in1()
             TextBox4.Text = intext
             TextBox3.Text = intext1
             Exit Sub
         End If
         If soufuku = 1 Then
             Call usbauto()
+            Call in1()
             TextBox4.Text = intext
             TextBox3.Text = intext1
             Exit Sub

@@ -32,6 +32,7 @@ Module Module0
 
     Public ipassword As Short
     Public ftt As Form4
+    Public ftt2 As Form5
     Public aa, filename As String
     Public i, i1, j, k, j1, j2 As Integer
     Public ret As Integer
@@ -270,6 +271,7 @@ L3:
                 ohan = 0.99
                 If j6 = i6 Then ohan = 0.6
                 If System.IO.File.Exists(filename3) Then
+                    i5m = 0
                     FileOpen(2, filename3, OpenMode.Input)
 L19:
                     Do While Not EOF(2)
@@ -323,11 +325,12 @@ L19:
                     For i = 1 To i5m
                         j = j + w8(i)
                     Next i
-                    ' The index file is rewritten from a .bak copy. Every record whose id was hit
-                    ' gets its seventh field raised by 1, and id-0 records are copied unchanged.
-                    FileCopy(filename3, aa1 & "\g-index.bak")
+                    ' g-index.txt, which threadtest splits anew on every call, is rewritten from a
+                    ' .bak copy. Every record whose id was hit in this split file gets its seventh
+                    ' field raised by 1, and id-0 records are copied unchanged.
+                    FileCopy(aa1 & "\g-index.txt", aa1 & "\g-index.bak")
                     FileOpen(2, aa1 & "\g-index.bak", OpenMode.Input)
-                    FileOpen(4, filename3, OpenMode.Output)
+                    FileOpen(4, aa1 & "\g-index.txt", OpenMode.Output)
 L21:
                     Do While Not EOF(2)
                         Input(2, ll1x) : Input(2, ll3x) : Input(2, aaa1x) : Input(2, aaa3x)
@@ -421,7 +424,9 @@ L1:
     ''' <summary>
     ''' Matches the template in filename8 at three scales on the plane chosen by kenshutsu2. It
     ''' merges nearby hits and draws the hits that survive. On return, i2m is 0 if anything was
-    ''' drawn, 1 if nothing was and 999 on abort.
+    ''' drawn, 1 if nothing was and 999 on abort. With ipass1 other than 0 nothing is drawn: i2m is 0
+    ''' when hits survive, i2 counts them, lm(i) holds each one's column and ws(i) its share of
+    ''' unequal pixels, so the smallest ws is the best match.
     ''' </summary>
     Sub kaoken(ipass1 As Integer)
         ReDim gimgx(5, 0)
@@ -614,7 +619,16 @@ L8:
                 Next i1
             Next l1
         End If
+        If ipass1 <> 0 Then
+            i2 = 0
+            For l1 = 0 To i3
+                For j22 = 1 To km1(l1, 0)
+                    i2 = i2 + 1 : lm(i2) = yimg3(0, j22, l1) : ws(i2) = 1 - k1mm(l1, 0, j22)
+                Next j22
+            Next l1
+        End If
         Erase gimgx
+        If ipass1 <> 0 Then GoTo L20
         Dim abc1 As System.Drawing.Brush
         Dim fon1 As System.Drawing.Font
         Dim pen11 As System.Drawing.Pen
@@ -886,7 +900,7 @@ L1:
                 w0(0, 1) = yimg2(4 + l, i1 + 1, j1)
                 w0(0, 2) = yimg2(4 + l, i1, j1 + 1)
                 w0(0, 3) = yimg2(4 + l, i1 + 1, j1 + 1)
-                rlev = (w0(0, 0) * (1 - ah) + w0(0, 1) * ah) * (1 - av) + (w0(0, 2) * (1 - ah) + w0(0, 3) * ah * av + 0.5)
+                rlev = (w0(0, 0) * (1 - ah) + w0(0, 1) * ah) * (1 - av) + (w0(0, 2) * (1 - ah) + w0(0, 3) * ah) * av + 0.5
                 If rlev > 255 Then rlev = 255
                 If rlev < 0 Then rlev = 0
 L1:
@@ -897,6 +911,22 @@ L1:
 L0:
         ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(shuku1x): 画像ファイルがない等のエラーです。" & vbCrLf
         ret = 1
+    End Sub
+    ''' <summary>
+    ''' Convolves rimg, gimg and bimg at (x1, y1) with the 3x3 kernel ic1 (5 sharpens, 2 finds
+    ''' edges) into w(1) to w(3). Neighbours outside pn x pn1 are taken from the nearest border pixel.
+    ''' </summary>
+    Sub conbolutr()
+        Dim kernel As Integer() = If(ic1 = 5, {0, -1, 0, -1, 5, -1, 0, -1, 0}, {-1, -1, -1, -1, 8, -1, -1, -1, -1})
+        Dim xx, yy As Integer
+        w(1) = 0 : w(2) = 0 : w(3) = 0
+        For p As Integer = 0 To 8
+            xx = Math.Min(Math.Max(x1 + p Mod 3 - 1, 0), pn - 1)
+            yy = Math.Min(Math.Max(y1 + p \ 3 - 1, 0), pn1 - 1)
+            w(1) = w(1) + kernel(p) * rimg(xx, yy)
+            w(2) = w(2) + kernel(p) * gimg(xx, yy)
+            w(3) = w(3) + kernel(p) * bimg(xx, yy)
+        Next
     End Sub
     Public Sub pset(x As Integer, y As Integer, c As Color)
         ftt.PictureBox2.CreateGraphics().FillRectangle((New SolidBrush(c)), x, y, 1, 1)

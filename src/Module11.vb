@@ -851,13 +851,13 @@ ERR1:
 
     Sub mnist()
         i3 = 1
-        ' j2 = 0 writes 60000 images to \mnist; j2 = 1 writes 10000 to \mnisttr. Any other value
-        ' keeps the previous a165 and i2.
+        ' j2 = 0 writes 60000 images to \mnist\mnist; j2 = 1 writes 10000 to \mnist\mnisttr, the
+        ' folders that autostudy reads for dlenz 0. Any other value keeps the previous a165 and i2.
         If j2 = 0 Then
-            a165 = aa1 & "\mnist"
+            a165 = aa1 & "\mnist\mnist"
             i2 = 60000
         ElseIf j2 = 1 Then
-            a165 = aa1 & "\mnisttr"
+            a165 = aa1 & "\mnist\mnisttr"
             i2 = 10000
         End If
 
@@ -1410,9 +1410,9 @@ ERR1:
 
     ''' <summary>
     ''' Resizes filename5 to 28 x 28 for digits or 32 x 32 otherwise and saves that copy. It then
-    ''' runs the networks through w11set and reports the best output.
+    ''' runs the networks through w11set and reports the best output, in a message box unless quiet.
     ''' </summary>
-    Sub nurala()
+    Sub nurala(Optional ByVal quiet As Boolean = False)
         Dim shukuto As Integer
         Dim kuhanx, kuhany As Integer
 
@@ -1473,7 +1473,7 @@ ERR1:
             aaa5(6) = "照合結果 なし (" & w8(x1m(1)) & ")"
         End If
 
-        MsgBox(aaa5(6))
+        If Not quiet Then MsgBox(aaa5(6))
 
         kuhan1 = kuhanx
         kuhan2 = kuhany
@@ -1483,6 +1483,8 @@ ERR1:
 
 
         aaa5(6) = "nuralaエラー 出力層数が異なる。"
+        ret = 0
+        If quiet Then Exit Sub
         MsgBox(aaa5(6))
         Stop
     End Sub
@@ -1597,6 +1599,9 @@ ERR1:
         ReDim w2m(0 To 200, 0 To 2592)
         ReDim w3m(10, 0 To 200)
 
+        ' The caches are new, so the flags must make the network routines load them again.
+        pass = 0
+        pass1 = 0
         On Error GoTo ERR1
 
         i6 = 1

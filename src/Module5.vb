@@ -139,6 +139,20 @@ L0:
         Dim RecoEnabled As Boolean
         Public Event Recognition(ByVal sender As Object, ByVal e As SKSpeechEventArgs)
 
+        ''' <summary>
+        ''' Creates the shared recognition context, hands its events to the three handlers below,
+        ''' and loads and activates the grammar file.
+        ''' </summary>
+        Public Sub New(ByVal GrammarFile As String)
+            objRecoContext = New SpSharedRecoContext
+            AddHandler objRecoContext.Recognition, AddressOf RecoContext_Recognition
+            AddHandler objRecoContext.Hypothesis, AddressOf RecoContext_Hypothesis
+            AddHandler objRecoContext.FalseRecognition, AddressOf RecoContext_FalseReco
+            grammar = objRecoContext.CreateGrammar(0)
+            grammar.CmdLoadFromFile(GrammarFile, SpeechLoadOption.SLOStatic)
+            grammar.CmdSetRuleIdState(0, SpeechRuleState.SGDSActive)
+        End Sub
+
         Public Property Enabled() As Boolean
             Get
                 Return RecoEnabled

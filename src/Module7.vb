@@ -731,9 +731,9 @@ Module Module7
         outcommc14(ix1) = con
     End Sub
     ''' <summary>
-    ''' Maps each recorded command to its opposite at the same index j in rimg row 0: 1 and 2, 4 and
-    ''' 6, 5 and 7 swap, while 3 stays. It then writes the count and the mapped list to 走行.txt in
-    ''' slot order.
+    ''' Maps each recorded command to its opposite, from the last to the first, into rimg row 0 from
+    ''' index 1: 1 and 2, 4 and 6, 5 and 7 swap, while 3 stays. It then writes the count and the
+    ''' mapped list to 走行.txt, so the file lists the way back.
     ''' </summary>
     Sub ruisekiend()
         For i = 1 To ix1
@@ -752,7 +752,7 @@ Module Module7
             ElseIf con = 7 Then
                 con = 5
             End If
-            rimg(j, 0) = con
+            rimg(i, 0) = con
         Next
 
         FileOpen(4, aa1 + "\tmp\走行.txt", OpenMode.Output)
