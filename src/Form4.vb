@@ -17,7 +17,7 @@ Public Class Form4
         Else
             filenamez = " " : filename3 = " " : filename7 = " " : password = " "
             filename4 = " " : filename10 = " " : filename12 = " " : filename5 = " " : filename11 = " "
-            gsik = 128 : ghan = 0.65 : dwm = 0.2 : j3 = 1
+            gsik = 128 : ghan = 0.8 : dwm = 0.2 : j3 = 1
             kuhan1 = 320 : kuhan2 = 240 : doutai1 = 20 : m = 20 : ohan = 3
             Call write15()
         End If
@@ -71,9 +71,10 @@ Public Class Form4
 
     Private Sub 画像認識ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 画像認識ToolStripMenuItem.Click
         Dim entries As New List(Of String)
+        Dim study As String = aa1 & "\study.txt"
         ' democ writes its frame list to tmp\study.txt, which kenshutsu 1 reads.
-        If kenshutsu = 0 Then filename1 = aa1 & "\study.txt" Else filename1 = aa1 & "\tmp\study.txt"
-        FileOpen(10, filename1, OpenMode.Input)
+        If kenshutsu = 1 Then study = aa1 & "\tmp\study.txt"
+        FileOpen(10, study, OpenMode.Input)
         Do While Not EOF(10)
             Input(10, a165)
             entries.Add(a165)

@@ -851,7 +851,12 @@ ons1:
                     aaa1 = token1(0)
                     If InStr(aaa1, ".wav") Then
                         dic.Add(token1(0), token1(1))
-                        filename8 = aa1 & "\" & aaa1
+                        ' kaoken matches the template's voiceprint, which seimon(1) saves as
+                        ' temporary4.bmp. A silent template is skipped.
+                        filename1 = aa1 & "\" & aaa1
+                        Call seimon(1)
+                        If ret = 1 Then Continue Do
+                        filename8 = aa1 & "\temporary4.bmp"
                         Call kaoken(1)
                         ' i2m = 999 stops the scan. Any value other than 1 counts as a match.
                         If i2m = 999 Then GoTo iv1

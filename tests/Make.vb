@@ -16,13 +16,20 @@ Public Module Make
     End Sub
 
     ''' <summary>
-    ''' A 16-bit mono recording at 8000 Hz of tones (Hz, seconds); 0 Hz is silence.
+    ''' A 16-bit mono recording at 8000 Hz over noise, of parts (from Hz, to Hz, seconds): a band
+    ''' of tones 31.25 Hz apart, each 1 dB below the one before, or silence where both are 0.
     ''' </summary>
-    Public Sub Wav(ByVal file As String, ParamArray tones As Single())
+    Public Sub Wav(ByVal file As String, ParamArray parts As Single())
         Dim samples As New List(Of Short)
-        For t = 0 To tones.Length - 1 Step 2
-            For n = 0 To CInt(tones(t + 1) * 8000) - 1
-                samples.Add(CShort(10000 * Math.Sin(2 * Math.PI * tones(t) * n / 8000)))
+        Dim noise As New Random(1)
+        For p = 0 To parts.Length - 1 Step 3
+            Dim length As Integer = CInt(parts(p + 2) * 8000)
+            For n = 0 To length - 1
+                Dim wave As Double = 0
+                For f As Single = parts(p) To parts(p + 1) Step 31.25
+                    wave += Math.Sin(2 * Math.PI * f * n / 8000) * 0.891 ^ ((f - parts(p)) / 31.25) / 8
+                Next
+                samples.Add(CShort(10000 * Math.Min(1, Math.Min(n, length - n) / 80) * wave + noise.Next(-200, 201)))
             Next
         Next
         Using w As New BinaryWriter(System.IO.File.Create(file))

@@ -1,0 +1,77 @@
+Public Class ImageTests
+    Private Shared Function Blocks(ByVal seed As Integer) As Func(Of Integer, Integer, Color)
+        Dim r As New Random(seed)
+        Dim cells(40, 30) As Boolean
+        For y = 0 To 30
+            For x = 0 To 40
+                cells(x, y) = r.Next(2) = 1
+            Next
+        Next
+        Return Function(x, y) If(cells(x \ 8, y \ 8), Color.White, Color.Black)
+    End Function
+
+    <Fact>
+    Public Sub RecognitionFindsTheTemplateOnlyInItsFrameAndCountsIt()
+        Dim folder As String = Start()
+        Dim frame = Blocks(1)
+        Make.Picture(Path.Combine(folder, "frame.bmp"), 320, 240, frame)
+        Make.Picture(Path.Combine(folder, "other.bmp"), 320, 240, Blocks(2))
+        Make.Picture(Path.Combine(folder, "templ.bmp"), 40, 32, Function(x, y) frame(x + 96, y + 64))
+        Make.Lines(Path.Combine(folder, "g-index.txt"), "1,-1,""templ.bmp"",""x"",0,""y"",0")
+        Make.Lines(Path.Combine(folder, "study.txt"), """0/frame.bmp""", """0/other.bmp""")
+        Run(Sub()
+                kenshutsu = 0 : kenshutsu1 = 0 : gcou = 0 : iopsw1 = 0
+            End Sub)
+        Menu("画像認識")
+        Dim text As String = Log()
+        Assert.Contains(folder & "\frame.bmp テンプレートtempl.bmp) 認識1個", text)
+        Assert.Contains(folder & "\other.bmp テンプレートtempl.bmp) 認識0個", text)
+        Assert.Equal("1,-1,""templ.bmp"",""x"",0,""y"",1", File.ReadAllLines(Path.Combine(folder, "g-index.txt"))(0))
+    End Sub
+
+    <Fact>
+    Public Sub MovingObjectIsCutOut()
+        Dim folder As String = Start()
+        Make.Picture(Path.Combine(folder, "a.bmp"), 320, 240, Function(x, y) Color.Gray)
+        Make.Picture(Path.Combine(folder, "b.bmp"), 320, 240, Function(x, y) If(x >= 100 And x < 140 And y >= 60 And y < 100, Color.Black, Color.Gray))
+        Make.Lines(Path.Combine(folder, "g-index.txt"))
+        Make.Lines(Path.Combine(folder, "study.txt"), """0/a.bmp""", """0/b.bmp""")
+        Run(Sub()
+                kenshutsu = 0 : kenshutsu1 = 1 : j3 = 0 : j4x = 0 : iopsw1 = 0
+            End Sub)
+        Menu("画像認識")
+        Run(Sub()
+                kenshutsu1 = 0 : j3 = 1
+            End Sub)
+        Assert.Contains(") 抽出1個", Log())
+        Using crop As New Bitmap(Path.Combine(folder, "tmp", "b+0.bmp"))
+            Assert.InRange(crop.Width, 40, 44)
+            Assert.Equal(Color.Black.ToArgb(), crop.GetPixel(crop.Width \ 2, crop.Height \ 2).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScaledTemplatesKeepTheirBlackAndWhite()
+        Start()
+        Run(Sub()
+                For y = 0 To 29
+                    For x = 0 To 19
+                        yimg2(4, x, y) = If((y \ 3) Mod 2 = 0, 0, 255)
+                    Next
+                Next
+                pninte = 20 : pn1inte = 30 : l = 0
+                For Each scale As Single In {1.2, 0.8}
+                    k1 = 1 : v1 = scale : v2 = scale
+                    shuku1x()
+                    For y = 0 To pn1a - 2
+                        Dim source As Single = y / scale
+                        If Math.Abs(source - Math.Floor(source) - 0.5) < 0.1 Then Continue For
+                        Dim expected As Integer = yimg2(4, 0, CInt(Math.Round(source)))
+                        For x = 0 To pna - 2
+                            Assert.Equal(expected, If(yimg1(1, x, y) >= 128, 255, 0))
+                        Next
+                    Next
+                Next
+            End Sub)
+    End Sub
+End Class
