@@ -146,7 +146,8 @@ Public Module Ui
 
     Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            If Not f.Modal OrElse f.AcceptButton Is Nothing Then Continue For
+            ' A dialog that is not shown yet ignores the click, so it waits for a later tick.
+            If Not f.Modal OrElse Not f.Visible OrElse f.AcceptButton Is Nothing Then Continue For
             If f.GetType().Name = "MessageBoxForm" Then
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
             Else
