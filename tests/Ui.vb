@@ -17,6 +17,8 @@ Public Module Ui
     Private ReadOnly phrases As New BlockingCollection(Of String)
     Private ReadOnly kept As New Text.StringBuilder
     Private invoker As Control
+    Private waiting As Form
+    Private ticks As Integer
 
     Private Class PhraseReader
         Inherits TextReader
@@ -146,8 +148,12 @@ Public Module Ui
 
     Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            ' A dialog that is not shown yet ignores the click, so it waits for a later tick.
-            If Not f.Modal OrElse Not f.Visible OrElse f.AcceptButton Is Nothing Then Continue For
+            If Not f.Modal OrElse f.AcceptButton Is Nothing Then Continue For
+            ' A dialog that is not shown yet ignores the click, so it is answered on its third tick.
+            If f IsNot waiting Then waiting = f : ticks = 0
+            ticks += 1
+            If ticks < 3 Then Return
+            waiting = Nothing
             If f.GetType().Name = "MessageBoxForm" Then
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
             Else
