@@ -101,6 +101,8 @@ Module Module0
     Public filename1 As String
     Public gimg1 As Integer(,) = New Integer(15, 100) {}
     Public j4x As Integer = 0
+    ' The moving-object background, kept between frames, since shuku overwrites bimg each frame.
+    Public haikei As Integer(,) = New Integer(1200, 900) {}
     Public yimg4 As Integer(,,) = New Integer(7, 1, 2) {}
     Public rimgx As Integer(,)
     Public gimgx As Integer(,)
@@ -154,6 +156,11 @@ Module Module0
             If ll1x = 0 Then Continue Do
             ' The second field picks the split file: -1 goes to g-index0, 0 to g-index1 and 1 to
             ' g-index2. Any other value is dropped.
+            ' A four-field record is written with its four fields, as kaoken0 writes it back.
+            If aaa3x = " " Then
+                If ll3x >= -1 And ll3x <= 1 Then WriteLine(7 + ll3x, ll1x, ll3x, aaa1x, aaa3x)
+                Continue Do
+            End If
             If ll3x = -1 Then WriteLine(6, ll1x, ll3x, aaa1x, aaa3x, ll4x, aaa2x, ll5x)
             If ll3x = 0 Then WriteLine(7, ll1x, ll3x, aaa1x, aaa3x, ll4x, aaa2x, ll5x)
             If ll3x = 1 Then WriteLine(8, ll1x, ll3x, aaa1x, aaa3x, ll4x, aaa2x, ll5x)
@@ -761,7 +768,7 @@ L10:
                 rimg(x1, y1) = flevc.R : gimg(x1, y1) = flevc.G
                 bimg(x1, y1) = flevc.B
                 h = flevc.GetBrightness()
-                If h * 255 > gsik Then rlev = 255 : rimg(x1, y1) = 0 Else rlev = 0 : rimg(x1, y1) = 1
+                If h * 255 > gsik Then rlev = 255 Else rlev = 0
                 yimg2(4, x1, y1) = rlev : yimg2(5, x1, y1) = rlev
                 v = flevc.GetHue()
                 ' k counts pixels with hue 0. When every pixel has hue 0, the brightness-only
@@ -786,15 +793,15 @@ L10:
                 Next x1
             Next y1
             dlenx = opw1 : dleny = octh1
-            For y1 = 0 To octh1 - 1
-                For x1 = 0 To opw1 - 1
-                    ' rimg is left as an inverted mask: 1 where the template is dark and 0 where
-                    ' it is bright.
-                    If yimg2(5, x1, y1) = 0 Then rimg(x1, y1) = 1
-                    If yimg2(5, x1, y1) = 255 Then rimg(x1, y1) = 0
-                Next x1
-            Next y1
         End If
+        ' senei above reads the template's own red channel from rimg, which is only then left as
+        ' an inverted mask: 1 where the template is dark and 0 where it is bright.
+        For y1 = 0 To octh1 - 1
+            For x1 = 0 To opw1 - 1
+                If yimg2(5, x1, y1) = 0 Then rimg(x1, y1) = 1
+                If yimg2(5, x1, y1) = 255 Then rimg(x1, y1) = 0
+            Next x1
+        Next y1
         pninte = opw1 : pn1inte = octh1
         Exit Sub
 L9:
@@ -1018,7 +1025,7 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' On the first call the green plane of yimg is stored as the background in bimg and nothing is
+    ''' On the first call the green plane of yimg is stored as the background in haikei and nothing is
     ''' detected. Later calls compare against it. The loops include pn and pn1, one column and row
     ''' past the frame.
     ''' </summary>
@@ -1030,7 +1037,7 @@ L0:
             i6 = pn : j6 = pn1
             For y1 = 0 To j6
                 For x1 = 0 To i6
-                    bimg(x1, y1) = yimg(1, x1, y1)
+                    haikei(x1, y1) = yimg(1, x1, y1)
                 Next x1
             Next y1
             Exit Sub
@@ -1060,7 +1067,7 @@ L2:
             For x1 = 0 To pn - 1
                 If gimg(x1, y1) < doutai1 Then j1 = 0 Else j1 = gimg(x1, y1) - doutai1
                 If gimg(x1, y1) > 255 - doutai1 Then j2 = 255 Else j2 = gimg(x1, y1) + doutai1
-                If bimg(x1, y1) >= j1 And bimg(x1, y1) <= j2 Then
+                If haikei(x1, y1) >= j1 And haikei(x1, y1) <= j2 Then
                     rimg(x1, y1) = 255
                 Else
                     rimg(x1, y1) = 0
@@ -1120,7 +1127,7 @@ L2:
         gimg1(6, 1) = 0
         For y1 = 0 To pn1
             For x1 = 0 To pn
-                bimg(x1, y1) = gimg(x1, y1)
+                haikei(x1, y1) = gimg(x1, y1)
             Next x1
         Next y1
         Exit Sub

@@ -1555,9 +1555,10 @@ ERR1:
         FileOpen(6, aaa5(3), OpenMode.Input)
         Do While Not EOF(6)
             Input(6, aaa5(1))
-            ' Each oon line must split on "*" into at least three parts: token1(1) is the round
-            ' and token1(2) the correct count.
+            ' An oon line "omomi-N.txt*round*count" gives the round in token1(1) and the correct
+            ' count in token1(2); other lines, such as an earlier run's summary, are passed over.
             token1 = Split(aaa5(1), "*")
+            If UBound(token1) < 2 Then Continue Do
             j20 = Val(token1(2))
             If kei2 < j20 Then
                 kei2 = j20

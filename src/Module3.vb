@@ -1180,9 +1180,9 @@ u3:
         ymin1 = ymin1 - 1
         ymax1 = ymax1 + 1
         ' Sample range of the marked region after a one-pixel margin. At 44100 Hz, xmin1 = 62 puts
-        ' the start at sample 42722.
-        wm(16) = xmin1 * wm(11) + wm(10)
-        wm(17) = xmax1 * wm(11) + wm(10)
+        ' the start at sample 42722. The margin only widens the span within the recording's samples.
+        wm(16) = System.Math.Max(xmin1 * wm(11) + wm(10), 0)
+        wm(17) = System.Math.Min(xmax1 * wm(11) + wm(10), ic1 - 1)
         If ipass <> 1 Then GoTo p33
         pninte = CInt(xmax1 - xmin1 + 1)
         pn1inte = CInt(ymax1 - ymin1 + 1)

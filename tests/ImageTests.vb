@@ -7,7 +7,7 @@ Public Class ImageTests
                 cells(x, y) = r.Next(2) = 1
             Next
         Next
-        Return Function(x, y) If(cells(x \ 8, y \ 8), Color.White, Color.Black)
+        Return Function(x, y) If(cells(x \ 8, y \ 8), Color.FromArgb(255, 200, 100), Color.Navy)
     End Function
 
     <Fact>
@@ -17,25 +17,28 @@ Public Class ImageTests
         Make.Picture(Path.Combine(folder, "frame.bmp"), 320, 240, frame)
         Make.Picture(Path.Combine(folder, "other.bmp"), 320, 240, Blocks(2))
         Make.Picture(Path.Combine(folder, "templ.bmp"), 40, 32, Function(x, y) frame(x + 96, y + 64))
-        Make.Lines(Path.Combine(folder, "g-index.txt"), "1,-1,""templ.bmp"",""x"",0,""y"",0")
+        Make.Lines(Path.Combine(folder, "g-index.txt"), "2,-1,""templ.bmp"","" """, "1,-1,""templ.bmp"",""x"",0,""y"",0")
         Make.Lines(Path.Combine(folder, "study.txt"), """0/frame.bmp""", """0/other.bmp""")
         Run(Sub()
                 kenshutsu = 0 : kenshutsu1 = 0 : gcou = 0 : iopsw1 = 0
             End Sub)
         Menu("画像認識")
         Dim text As String = Log()
-        Assert.Contains(folder & "\frame.bmp テンプレートtempl.bmp) 認識1個", text)
-        Assert.Contains(folder & "\other.bmp テンプレートtempl.bmp) 認識0個", text)
-        Assert.Equal("1,-1,""templ.bmp"",""x"",0,""y"",1", File.ReadAllLines(Path.Combine(folder, "g-index.txt"))(0))
+        Assert.Equal(2, Regex.Matches(text, Regex.Escape(folder & "\frame.bmp テンプレートtempl.bmp) 認識1個")).Count)
+        Assert.Equal(2, Regex.Matches(text, Regex.Escape(folder & "\other.bmp テンプレートtempl.bmp) 認識0個")).Count)
+        Assert.Equal({"2,-1,""templ.bmp"","" """, "1,-1,""templ.bmp"",""x"",0,""y"",1"}, File.ReadAllLines(Path.Combine(folder, "g-index.txt")))
     End Sub
 
     <Fact>
     Public Sub MovingObjectIsCutOut()
         Dim folder As String = Start()
-        Make.Picture(Path.Combine(folder, "a.bmp"), 320, 240, Function(x, y) Color.Gray)
-        Make.Picture(Path.Combine(folder, "b.bmp"), 320, 240, Function(x, y) If(x >= 100 And x < 140 And y >= 60 And y < 100, Color.Black, Color.Gray))
+        ' An orange bar stands in every frame; b adds a black square.
+        Dim still As Func(Of Integer, Integer, Color) = Function(x, y) If(x >= 200 And x < 260 And y >= 150 And y < 170, Color.Orange, Color.Gray)
+        Make.Picture(Path.Combine(folder, "a.bmp"), 320, 240, still)
+        Make.Picture(Path.Combine(folder, "a2.bmp"), 320, 240, still)
+        Make.Picture(Path.Combine(folder, "b.bmp"), 320, 240, Function(x, y) If(x >= 100 And x < 140 And y >= 60 And y < 100, Color.Black, still(x, y)))
         Make.Lines(Path.Combine(folder, "g-index.txt"))
-        Make.Lines(Path.Combine(folder, "study.txt"), """0/a.bmp""", """0/b.bmp""")
+        Make.Lines(Path.Combine(folder, "study.txt"), """0/a.bmp""", """0/a2.bmp""", """0/b.bmp""")
         Run(Sub()
                 kenshutsu = 0 : kenshutsu1 = 1 : j3 = 0 : j4x = 0 : iopsw1 = 0
             End Sub)
@@ -43,7 +46,7 @@ Public Class ImageTests
         Run(Sub()
                 kenshutsu1 = 0 : j3 = 1
             End Sub)
-        Assert.Contains(") 抽出1個", Log())
+        Assert.Equal({"抽出0個", "抽出1個"}, Regex.Matches(Log(), "動体抽出\(.*\) (抽出\d個)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
         Using crop As New Bitmap(Path.Combine(folder, "tmp", "b+0.bmp"))
             Assert.InRange(crop.Width, 40, 44)
             Assert.Equal(Color.Black.ToArgb(), crop.GetPixel(crop.Width \ 2, crop.Height \ 2).ToArgb())

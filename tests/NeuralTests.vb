@@ -58,11 +58,14 @@ Public Class NeuralTests
         Dim folder As String = Start()
         PictureSet(Path.Combine(folder, "mnist", "mnist"), 6)
         PictureSet(Path.Combine(folder, "mnist", "mnisttr"), 6)
+        ' The oon file as an earlier run left it, with a count no round of this one reaches.
+        Make.Lines(Path.Combine(folder, "runoon.txt"), """omomi-3.txt*77*99""", """終了   計算回数77 最大の正解件数99""")
         Answers.Enqueue(RunFile(Path.Combine(folder, "run.txt"), 0, 6, 36, 10))
         Menu("連続学習")
         Dim rounds As String() = File.ReadAllLines(Path.Combine(folder, "runoon.txt"))
-        Assert.Equal(1001, rounds.Length)
-        Assert.Matches("^""終了   計算回数\d+ 最大の正解件数6""$", rounds(1000))
+        Assert.Equal(1003, rounds.Length)
+        Assert.Equal("""終了   計算回数77 最大の正解件数99""", rounds(1002))
+        Assert.Equal("終了" & Path.Combine(folder, "runoon.txt") & "から参照下さい。", Messages.Last())
     End Sub
 
     <Fact>

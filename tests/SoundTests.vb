@@ -38,14 +38,17 @@ Public Class SoundTests
         Dim folder As String = Recordings()
         ' The judgement value (音認識判定値) set for these short recordings.
         Run(Sub() ohan = 0.5)
-        Answers.Enqueue(Path.Combine(folder, "a.wav"))
-        Answers.Enqueue(Path.Combine(folder, "a.wav"))
+        ' Both recordings sound from their first sample to their last.
+        Make.Wav(Path.Combine(folder, "s.wav"), 1000, 1625, 0.5)
+        Make.Wav(Path.Combine(folder, "c.wav"), 3000, 3500, 0.5)
+        Answers.Enqueue(Path.Combine(folder, "s.wav"))
+        Answers.Enqueue(Path.Combine(folder, "s.wav"))
         Menu("音声照合")
-        Assert.Contains("音声照合 一致 (" & folder & "/a.wav 照合値0)", Log())
-        Make.Wav(Path.Combine(folder, "c.wav"), 0, 0, 0.3, 3000, 3500, 0.5, 0, 0, 0.3)
-        Answers.Enqueue(Path.Combine(folder, "a.wav"))
+        Assert.Contains("音声照合 一致 (" & folder & "/s.wav 照合値0)", Log())
+        Answers.Enqueue(Path.Combine(folder, "s.wav"))
         Answers.Enqueue(Path.Combine(folder, "c.wav"))
         Menu("音声照合")
         Assert.Contains("音声照合 不一致 (" & folder & "/c.wav", Log())
+        Assert.DoesNotContain("照合値999", Log())
     End Sub
 End Class
