@@ -156,14 +156,14 @@ Module Module0
             If ll1x = 0 Then Continue Do
             ' The second field picks the split file: -1 goes to g-index0, 0 to g-index1 and 1 to
             ' g-index2. Any other value is dropped.
-            ' A four-field record is written with its four fields, as kaoken0 writes it back.
-            If aaa3x = " " Then
-                If ll3x >= -1 And ll3x <= 1 Then WriteLine(7 + ll3x, ll1x, ll3x, aaa1x, aaa3x)
-                Continue Do
+            ' It goes to file 7 + the field, with its four or seven fields, as kaoken0 writes it back.
+            If ll3x >= -1 And ll3x <= 1 Then
+                If aaa3x <> " " Then
+                    WriteLine(7 + ll3x, ll1x, ll3x, aaa1x, aaa3x, ll4x, aaa2x, ll5x)
+                Else
+                    WriteLine(7 + ll3x, ll1x, ll3x, aaa1x, aaa3x)
+                End If
             End If
-            If ll3x = -1 Then WriteLine(6, ll1x, ll3x, aaa1x, aaa3x, ll4x, aaa2x, ll5x)
-            If ll3x = 0 Then WriteLine(7, ll1x, ll3x, aaa1x, aaa3x, ll4x, aaa2x, ll5x)
-            If ll3x = 1 Then WriteLine(8, ll1x, ll3x, aaa1x, aaa3x, ll4x, aaa2x, ll5x)
         Loop
         FileClose(2) : FileClose(6) : FileClose(7) : FileClose(8)
         i5x = 0 : passa = 0 : passb = 0 : pass = 0 : pass1 = 0
