@@ -250,7 +250,8 @@ L3:
         End If
         If j3 = 1 Then
             ic1 = 5
-            senei()
+            ' After doutai0, rimg holds the change mask; yimg already holds the sharpened frame.
+            If kenshutsu1 <> 1 Then senei()
             For y1 = 0 To pn1 - 1
                 Application.DoEvents()
                 For x1 = 0 To pn - 1

@@ -32,15 +32,17 @@ Public Class ImageTests
     <Fact>
     Public Sub MovingObjectIsCutOut()
         Dim folder As String = Start()
-        ' An orange bar stands in every frame; b adds a black square.
+        ' An orange bar stands in every frame; b adds a white square, which has a template.
         Dim still As Func(Of Integer, Integer, Color) = Function(x, y) If(x >= 200 And x < 260 And y >= 150 And y < 170, Color.Orange, Color.Gray)
+        Dim moved As Func(Of Integer, Integer, Color) = Function(x, y) If(x >= 100 And x < 140 And y >= 60 And y < 100, Color.White, still(x, y))
         Make.Picture(Path.Combine(folder, "a.bmp"), 320, 240, still)
         Make.Picture(Path.Combine(folder, "a2.bmp"), 320, 240, still)
-        Make.Picture(Path.Combine(folder, "b.bmp"), 320, 240, Function(x, y) If(x >= 100 And x < 140 And y >= 60 And y < 100, Color.Black, still(x, y)))
-        Make.Lines(Path.Combine(folder, "g-index.txt"))
+        Make.Picture(Path.Combine(folder, "b.bmp"), 320, 240, moved)
+        Make.Picture(Path.Combine(folder, "templ.bmp"), 48, 48, Function(x, y) moved(x + 96, y + 56))
+        Make.Lines(Path.Combine(folder, "g-index.txt"), "1,-1,""templ.bmp"","" """)
         Make.Lines(Path.Combine(folder, "study.txt"), """0/a.bmp""", """0/a2.bmp""", """0/b.bmp""")
         Run(Sub()
-                kenshutsu = 0 : kenshutsu1 = 1 : j3 = 0 : j4x = 0 : iopsw1 = 0
+                kenshutsu = 0 : kenshutsu1 = 1 : j3 = 1 : j4x = 0 : iopsw1 = 0 : gcou = 0
             End Sub)
         Menu("画像認識")
         Run(Sub()
@@ -49,8 +51,9 @@ Public Class ImageTests
         Assert.Equal({"抽出0個", "抽出1個"}, Regex.Matches(Log(), "動体抽出\(.*\) (抽出\d個)").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
         Using crop As New Bitmap(Path.Combine(folder, "tmp", "b+0.bmp"))
             Assert.InRange(crop.Width, 40, 44)
-            Assert.Equal(Color.Black.ToArgb(), crop.GetPixel(crop.Width \ 2, crop.Height \ 2).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), crop.GetPixel(crop.Width \ 2, crop.Height \ 2).ToArgb())
         End Using
+        Assert.Contains(folder & "\b.bmp テンプレートtempl.bmp) 認識1個", Log())
     End Sub
 
     <Fact>
