@@ -136,6 +136,7 @@ Public Class Form2xx
         FileClose(3)
         Exit Sub
 L0:
+        FileClose(2, 3)
         MsgBox("toxml エラーです。")
     End Sub
 
@@ -147,7 +148,8 @@ L0:
         With Process1.StartInfo
             .FileName = aa & "\fspk.exe"
             .WindowStyle = ProcessWindowStyle.Normal
-            .Arguments = "xml " & aa1
+            ' The folder is quoted, so a path with spaces stays one argument.
+            .Arguments = "xml """ & aa1 & """"
         End With
         ' Start returns at once, so the message shows while fspk.exe may still be running.
         Process1.Start()

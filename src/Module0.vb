@@ -28,7 +28,7 @@ Module Module0
     ''' flags for hits.
     ''' </summary>
     Public yimg1 As Integer(,,) = New Integer(15, 320, 263) {}
-    Public yimg2 As Integer(,,) = New Integer(15, 320, 263) {}
+    Public yimg2 As Integer(,,) = New Integer(15, 640, 480) {}
 
     Public ipassword As Short
     Public ftt As Form4
@@ -186,7 +186,9 @@ Module Module0
             If filename4 = filename10 Then GoTo L0
             filename = filename10
             Try
+                Dim img0 As System.Drawing.Image = ftt.PictureBox1.Image
                 ftt.PictureBox1.Image = System.Drawing.Image.FromFile(filename)
+                If img0 IsNot Nothing Then img0.Dispose()
             Catch ex As Exception
                 ' a starts at 100, and the sub leaves right after a failure, so the first failed
                 ' open in a call already prints the wait message.
@@ -226,10 +228,12 @@ L3:
             ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(kaoken0): 原画像ファイルが指定されていない。" & vbCrLf
             Exit Sub
         End If
-        ftt.PictureBox1.Image = System.Drawing.Image.FromFile(filename)
         ' kuhan1 and kuhan2 are saved because the small-frame branch overwrites them. They are put
-        ' back at L1, but not on the L2 error path.
+        ' back at L1 and on the L2 error path.
         wm(14) = kuhan1 : wm(15) = kuhan2
+        Dim img0 As System.Drawing.Image = ftt.PictureBox1.Image
+        ftt.PictureBox1.Image = System.Drawing.Image.FromFile(filename)
+        If img0 IsNot Nothing Then img0.Dispose()
         Dim sa11 As New System.Drawing.Bitmap(filename)
         ' Frames smaller than 320x240 get a target size equal to their own size, so shuku uses a
         ' scale of 1.
@@ -376,6 +380,7 @@ L1:
 L2:
         ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(kaoken0)：不良のエラーです。" & vbCrLf
         FileClose(2) : FileClose(4)
+        kuhan1 = wm(14) : kuhan2 = wm(15)
         i2mm = 999
     End Sub
 
@@ -491,16 +496,17 @@ L2:
                         If k > j20 Then
                             i2 = i2 + 1
                             ' Only the first 100 hits are stored. A 101st hit ends the search on
-                            ' this plane, and the count is still stored in gimgx.
+                            ' this plane; the count is still stored in gimgx, and the 100 are merged.
                             If i2 <= 100 Then
                                 x1m(i2) = x1 : y1m(i2) = y1 : km(i2) = k
                             Else
-                                gimgx(l1, 0) = i2 : GoTo L3
+                                gimgx(l1, 0) = i2 : i2 = 100 : GoTo L24
                             End If
                         End If
                     Next x1
                 Next y1
                 gimgx(l1, 0) = i2
+L24:
                 If i2 = 0 Then GoTo L3
                 ' Hits closer than 0.4 of the template width are treated as the same object. For
                 ' example, a 50-pixel template gives a radius of 20.
@@ -549,7 +555,7 @@ L3:
                 If l <> Math.Abs(kenshutsu2) Then GoTo L7
                 For j1 = 1 To km1(l1, l)
                     i2 = i2 + 1
-                    If i2 > 40 Then i2 = 40 : GoTo L8
+                    If i2 > 40 Then i2 = 40 : Exit For
                     k1mm(l1, 0, i2) = k1mm(l1, l, j1)
                     yimg3(0, i2, l1) = yimg3(l, j1, l1)
                     yimg3(2, i2, l1) = yimg3(l + 2, j1, l1)
@@ -732,6 +738,7 @@ L21:
             Next j22
         Next l1
 L20:
+        If garh3 IsNot Nothing Then garh3.Dispose() : pen11.Dispose() : fon1.Dispose() : abc1.Dispose()
         If i2 <> 0 Then
             i2m = 0 : Exit Sub
         End If
@@ -756,8 +763,8 @@ L10:
         Dim sa31 As New Bitmap(filename8)
         Dim opw1, octh1 As Long
         opw1 = sa31.Width : octh1 = sa31.Height
-        ' Larger templates only produce a warning, but the arrays behind yimg2 go only up to
-        ' 320x263.
+        ' Larger templates only produce a warning, but the arrays behind yimg1, where kaoken puts the
+        ' scaled template, go only up to 320x263.
         If opw1 > 320 Or octh1 > 240 Then
             ftt.TextBox1.Text = ftt.TextBox1.Text & "warning(ghenkan): サンプル画像(" & filename8 & ")が320x240より大きいので画像検出できません。続行" & vbCrLf
         End If
@@ -777,6 +784,7 @@ L10:
                 If v = 0 Then k = k + 1
             Next x1
         Next y1
+        sa31.Dispose()
         If k <> opw1 * octh1 Then
             ic1 = 5 : senei()
             For y1 = 0 To octh1 - 1
@@ -821,6 +829,7 @@ L1:
         v1 = kuhan1 / pn : v2 = kuhan2 / pn1
         ' When either factor enlarges the frame, a blank 640x480 canvas is used, so the drawn
         ' result must stay within that size.
+        If ftt.PictureBox2.Image IsNot Nothing Then ftt.PictureBox2.Image.Dispose()
         If v1 > 1 Or v2 > 1 Then
             ftt.PictureBox2.Width = 640 : ftt.PictureBox2.Height = 480
             ftt.PictureBox2.Image = New System.Drawing.Bitmap(ftt.PictureBox2.Width, ftt.PictureBox2.Height)
@@ -832,10 +841,11 @@ L1:
         g.ResetTransform()
         g.ScaleTransform(v1, v2)
         g.DrawImage(ftt.PictureBox1.Image, 0, 0)
+        g.Dispose()
         Dim sa11 As New System.Drawing.Bitmap(ftt.PictureBox2.Image)
         pn = pn * v1 : pn1 = pn1 * v2
         ' The channel arrays hold 1201x901, but the scaled frame is limited to 640x480 here.
-        If pn > 640 Or pn1 > 480 Then ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(shuku): 縮小拡大画像は配列640x480より大きくできません。" & vbCrLf : ret = 1 : Exit Sub
+        If pn > 640 Or pn1 > 480 Then ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(shuku): 縮小拡大画像は配列640x480より大きくできません。" & vbCrLf : sa1.Dispose() : sa11.Dispose() : ret = 1 : Exit Sub
         For y1 = 0 To pn1 - 1
             Application.DoEvents()
             For x1 = 0 To pn - 1

@@ -92,6 +92,7 @@ Module Module11
         MsgBox("caltech1r終了 画像と画像リストlist.txt,list1.txt" & a165 & "に作成")
         Exit Sub
 ERR1:
+        FileClose(2, 3, 4, 5)
         MsgBox("caltech1rエラー: " & l & " " & aaa5(2))
     End Sub
 
@@ -159,11 +160,11 @@ ERR1:
                         For x1 = 0 To pn - 1
                             i1 = 0
                             For y1 = j1 - 1 To j2 - 1
-                                i1 = i1 + 1
                                 flevc = Color.FromArgb(rimg(x1, y1), gimg(x1, y1), bimg(x1, y1))
                                 rimg(x1, i1) = flevc.R
                                 gimg(x1, i1) = flevc.G
                                 bimg(x1, i1) = flevc.B
+                                i1 = i1 + 1
                             Next
                         Next
                         pn1 = i1 '正方化 pn1
@@ -177,14 +178,14 @@ ERR1:
                             j2 = pn - j - 1
                         End If
 
-                        For y1 = 0 To pn1
+                        For y1 = 0 To pn1 - 1
                             i1 = 0
                             For x1 = j1 - 1 To j2 - 1
-                                i1 = i1 + 1
                                 flevc = Color.FromArgb(rimg(x1, y1), gimg(x1, y1), bimg(x1, y1))
                                 rimg(i1, y1) = flevc.R
                                 gimg(i1, y1) = flevc.G
                                 bimg(i1, y1) = flevc.B
+                                i1 = i1 + 1
                             Next
                         Next
                         pn = i1 '正方化 pn
@@ -207,8 +208,11 @@ ERR1:
                     '縮小拡大
                     filename5 = filename
                     ' shuku2 draws PictureBox4.Image, so it must hold the square picture first.
-                    ' Image.FromFile keeps that file open while the image is shown.
+                    ' Image.FromFile keeps that file open while the image is shown; the one before is
+                    ' released.
+                    Dim img0 As Image = ftt.PictureBox4.Image
                     ftt.PictureBox4.Image = Image.FromFile(filename)      '修正画像
+                    If img0 IsNot Nothing Then img0.Dispose()
                     kuhan1 = dlenx '縮小範囲Ｘ
                     kuhan2 = dleny
                     ' shuku2 replaces rimg/gimg/bimg and pn/pn1 with the resized picture, and
@@ -269,6 +273,7 @@ ERR1:
         v2 = kuhan2 / pn1
 
         '拡大の場合640x480size
+        If ftt.PictureBox3.Image IsNot Nothing Then ftt.PictureBox3.Image.Dispose()
         If v1 > 1 Or v2 > 1 Then
             ftt.PictureBox3.Width = 640
             ftt.PictureBox3.Height = 480
@@ -282,6 +287,7 @@ ERR1:
         g.ResetTransform()
         g.ScaleTransform(v1, v2)
         g.DrawImage(ftt.PictureBox4.Image, 0, 0)
+        g.Dispose()
 
         Dim fromImage5 As Bitmap = New Bitmap(ftt.PictureBox3.Image)
 
@@ -291,6 +297,8 @@ ERR1:
         ' refused with ret = 1.
         If pn > 640 Or pn1 > 480 Then
             ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(shuku2): " & "縮小拡大画像は配列640x480より大きくできません。" & vbCrLf
+            fromImage.Dispose()
+            fromImage5.Dispose()
             ret = 1
             Exit Sub
         End If
@@ -312,7 +320,7 @@ ERR1:
 
 ERR1:
         ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(shuku2): " & "画像ファイルがない等のエラーです。" & vbCrLf
-        fromImage.Dispose()
+        If fromImage IsNot Nothing Then fromImage.Dispose()
         ret = 1
         Exit Sub
 
@@ -447,7 +455,9 @@ ERR1:
             ElseIf l1 = 5 Then
                 '縮小拡大
                 'size変更する場合
+                Dim img0 As Image = ftt.PictureBox4.Image
                 ftt.PictureBox4.Image = Image.FromFile(filename)      '修正画像
+                If img0 IsNot Nothing Then img0.Dispose()
                 filename5 = filename
                 ' kuhan1 and kuhan2 are not set in this routine, so mode 5 resizes to whatever
                 ' size was left in them.
@@ -474,7 +484,9 @@ ERR1:
             ElseIf l1 = 6 Then
                 '拡大後元に
                 'size変更する場合
+                Dim img0 As Image = ftt.PictureBox1.Image
                 ftt.PictureBox1.Image = Image.FromFile(filename)      '修正画像
+                If img0 IsNot Nothing Then img0.Dispose()
               
                 ' Enlarges by 1.1 with shuku, then copies a centred window of the original size
                 ' back to the top-left. The picture is zoomed in while its size is kept.
@@ -562,6 +574,7 @@ Label1:
         Exit Sub
 
 ERR1:
+        FileClose(3, 4)
         MsgBox("dirread2 エラー終了")
 
     End Sub
@@ -621,7 +634,9 @@ ERR1:
             WriteLine(4, ic2)
             filename = aaa5(0) & filename5
 
+            Dim img0 As Image = ftt.PictureBox1.Image
             ftt.PictureBox1.Image = Image.FromFile(filename)      '修正画像
+            If img0 IsNot Nothing Then img0.Dispose()
 
 
             '縮小拡大処理
@@ -657,7 +672,9 @@ ERR1:
 
             ' shukur draws PictureBox1, so the cropped intermediate must be shown there before the
             ' second pass.
+            img0 = ftt.PictureBox1.Image
             ftt.PictureBox1.Image = Image.FromFile(filename)      '修正画像
+            img0.Dispose()
             ido1 = 0
             w8(0) = ido1 / 180 * men  '0にして縮小拡大
 
@@ -720,6 +737,7 @@ ERR1:
         v2 = kuhan2 / pn1
 
         '拡大の場合640x480size
+        If ftt.PictureBox2.Image IsNot Nothing Then ftt.PictureBox2.Image.Dispose()
         If v1 > 1 Or v2 > 1 Then
             ftt.PictureBox2.Width = 640
             ftt.PictureBox2.Height = 480
@@ -750,6 +768,7 @@ ERR1:
         End If
         g.ScaleTransform(v1, v2)
         g.DrawImage(ftt.PictureBox1.Image, 0, 0)
+        g.Dispose()
 
         Dim fromImage5 As Bitmap = New Bitmap(ftt.PictureBox2.Image)
 
@@ -757,6 +776,8 @@ ERR1:
         pn1 = pn1 * v2
         If pn > 640 Or pn1 > 480 Then
             ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(shuku): " & "縮小拡大画像は配列640x480より大きくできません。" & vbCrLf
+            fromImage.Dispose()
+            fromImage5.Dispose()
             ret = 1
             Exit Sub
         End If
@@ -843,7 +864,7 @@ ERR1:
 
 ERR1:
         ftt.TextBox1.Text = ftt.TextBox1.Text & "ERR(shukur): " & "画像ファイルがない等のエラーです。" & vbCrLf
-        fromImage.Dispose()
+        If fromImage IsNot Nothing Then fromImage.Dispose()
         ret = 1
         Exit Sub
 

@@ -23,7 +23,7 @@ Module Module3
     End Structure
     Structure wav2
         ''' <summary>
-        ''' A single byte, used to scan for the data chunk.
+        ''' A single byte.
         ''' </summary>
         <VBFixedString(1)> Public hid2 As String
     End Structure
@@ -90,6 +90,8 @@ Module Module3
             End If
         End If
         cofy = 320 / (y1x - dy)
+        ' The maximum is kept for the top label, since y1x is reused for the axes below.
+        cofx = y1x
         For i = 1 To n
             y2(i) = (y2(i) - dy) * cofy + 10
         Next
@@ -112,7 +114,7 @@ Module Module3
             y1x = 10 + (i - 1) * 64
             g.DrawLine(rp1, x1x, y0 - y1x, x1x + 320, y0 - y1x)
             If i = 1 Then g.DrawString(Str((dy)), mincho1, brush1, 10, y0 - y1x)
-            If i = 6 Then g.DrawString(Str((y1x)), mincho1, brush1, 10, y0 - y1x)
+            If i = 6 Then g.DrawString(Str((cofx)), mincho1, brush1, 10, y0 - y1x)
         Next
         g.DrawString(filename1, mincho1, brush1, 20, y0 - 340)
         For i = 2 To n
@@ -249,7 +251,8 @@ ERR1:
                 If ZMIN > rimgx(j, j1) Then ZMIN = rimgx(j, j1)
             Next
         Next
-        pn = 350
+        ' 350 px, or wider when the last frame lies further right (64 px a second).
+        pn = System.Math.Max(350, x2(ic3) + 2)
         pn1 = 263
         pninte = CInt(pn)
         pn1inte = CInt(pn1)
@@ -438,8 +441,8 @@ u3:
         Exit Sub
 p3err:
         MsgBox("ERR(draw3)：表示不良")
-        bnew.Dispose()
-        bnew1.Dispose()
+        If bnew IsNot Nothing Then bnew.Dispose()
+        If bnew1 IsNot Nothing Then bnew1.Dispose()
         End
 
     End Sub
@@ -448,7 +451,10 @@ p3err:
     ''' </summary>
     Private Sub psetx(x As Integer, y As Integer, c As System.Drawing.Color)
         Dim g As Graphics = ftt.PictureBox2.CreateGraphics()
-        g.FillRectangle(New SolidBrush(c), x, y, 1, 1)
+        Dim b As New SolidBrush(c)
+        g.FillRectangle(b, x, y, 1, 1)
+        b.Dispose()
+        g.Dispose()
     End Sub
     ''' <summary>
     ''' Loads filename1 into l_wave (and r_wave for stereo) and sets ic1 to the number of frames.
@@ -458,27 +464,23 @@ p3err:
         ic1 = 0
         On Error GoTo ERR1
         FileOpen(1, filename1, OpenMode.Binary)
-        ' Each read of g1 moves exactly four bytes: the RIFF id, the RIFF size, the WAVE id, then
-        ' the first chunk id.
+        ' No format is known until this file's fmt chunk is read.
+        wavfmt = New pcmwaveformat
+        ' Each read of g1 moves exactly four bytes: the RIFF id, the RIFF size, then the WAVE id.
         FileGet(1, g1)
         FileGet(1, hdsize)
         FileGet(1, g1)
-        FileGet(1, g1)
-        If InStr(g1.hid, "fmt") Then
-            FileGet(1, hdsize)
-            ' Reads the structure field by field, 16 bytes in all, so the field order of
-            ' waveformat and pcmwaveformat must follow the fmt chunk layout.
-            FileGet(1, wavfmt)
-        End If
         Do While Not EOF(1)
-            ' Finds the data chunk by reading one byte at a time until a "d". The next three bytes
-            ' are taken as the rest of the id, and the following four as the data length.
-            FileGet(1, g2)
-            If InStr(g2.hid2, "d") Then
-                FileGet(1, g2)
-                FileGet(1, g2)
-                FileGet(1, g2)
-                FileGet(1, hdsize)
+            ' Walks the chunks: a four-byte id, a four-byte length, then the body, padded to an even
+            ' length. fmt is read, data is loaded and ends the walk, and any other chunk is skipped.
+            FileGet(1, g1)
+            FileGet(1, hdsize)
+            If g1.hid = "fmt " Then
+                ' Reads the structure field by field, 16 bytes in all, so the field order of
+                ' waveformat and pcmwaveformat must follow the fmt chunk layout.
+                FileGet(1, wavfmt)
+                Seek(1, Seek(1) + hdsize - 16 + (hdsize And 1))
+            ElseIf g1.hid = "data" Then
                 If hdsize < 0 Or wavfmt.wf.nblockalign <= 0 Then GoTo ERR1
                 ' Clamps the length to the bytes left in the file, so a truncated recording still
                 ' loads.
@@ -508,6 +510,9 @@ p3err:
                     ftt.TextBox1.Text = ftt.TextBox1.Text + "wraning(onread):音声が８ビットか１６ビットでない。" & Chr(13) & Chr(10)
                     GoTo ucl1
                 End If
+                Exit Do
+            Else
+                Seek(1, Seek(1) + hdsize + (hdsize And 1))
             End If
         Loop
         ' If ic1 is still 0 here, no data chunk was found, and control falls through to the error
@@ -532,7 +537,8 @@ ucl1:
     ''' every exit.
     ''' </summary>
     Public Sub onwrite()
-        Dim ibity As Int32
+        ' The bit depth of the last file read.
+        Dim ibity As Int32 = wavfmt.wbitspersample
         On Error GoTo R1
         FileOpen(1, filename1, OpenMode.Binary)
         wavfmt.wf.nchannels = 1
@@ -540,7 +546,7 @@ ucl1:
         wavfmt.wf.nblockalign = CInt(wavfmt.wf.nchannels * ibity / 8)
         g1.hid = "RIFF"
         FilePut(1, g1)
-        hdsize = 44 + ic1 * wavfmt.wf.nblockalign
+        hdsize = 36 + ic1 * wavfmt.wf.nblockalign
         FilePut(1, hdsize)
         g1.hid = "WAVE"
         FilePut(1, g1)
@@ -574,8 +580,8 @@ ucl1:
             MsgBox("warning(owrite)：８ビット、１６ビットでない")
             End
         End If
-        FileClose(1)
 R1:
+        FileClose(1)
         ic1 = 0
     End Sub
     ''' <summary>
@@ -1192,7 +1198,7 @@ u3:
             If y1 >= ymin1 And y1 <= ymax1 Then
                 j = j + 1
                 i = -1
-                For x1 = 0 To wm(23)
+                For x1 = 0 To xmax1
                     If x1 >= xmin1 And x1 <= xmax1 Then
                         i = i + 1
                         If gimg(x1, y1) = 255 Then
@@ -1210,10 +1216,10 @@ u3:
         bnew1.Dispose()
 p33:    Exit Sub
 p3errr:
-        ' End stops the whole application after this message.
+        ' seimon hands ret = 1 on to its caller.
         ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(draw3r):18.7秒以上等声紋図エラー"
         ret = 1
-        End
+        Exit Sub
     End Sub
     ''' <summary>
     ''' Compares the template filename8 with the input filename by their cepstral envelopes.
@@ -1369,12 +1375,13 @@ ce5:
         n = 2 ^ r
         m = CInt(n / 2)
         FFT0(x, y, n, -1)
-        For i = 1 To m
+        For i = 1 To m + 1
             t = x(i) * x(i) + y(i) * y(i)
             x(i) = 20 * System.Math.Log10(t)
             ' Mirrors the first half onto the second so the inverse transform works on a symmetric
-            ' spectrum.
-            j = n + 1 - i
+            ' spectrum: bin i (frequency i - 1) goes to bin n + 2 - i, while DC (i = 1) and the
+            ' Nyquist bin (i = m + 1) stay where they are.
+            j = (n + 1 - i) Mod n + 1
             x(j) = x(i)
         Next
         For i = 1 To n
@@ -1429,6 +1436,7 @@ ce5:
         Next
         x1x = x(1)
         dx = x(1)
+        y2(1) = x(1)
         For i = 2 To n / 2
             y2(i) = x(i)
             If y2(i) > x1x Then x1x = y2(i)

@@ -24,9 +24,8 @@ Module Module5
 
         For c = 0 To UBound(token)
             aaa3 = token(c)
-            ' Takes the token without its one-character marker. An empty token gives Mid a length
-            ' of -1, which throws and jumps to L0, so later tokens are not handled.
-            Module0.filenamez = Mid(aaa3, 2, Len(aaa3) - 1)
+            ' Takes the token without its one-character marker; an empty token gives "".
+            Module0.filenamez = Mid(aaa3, 2)
 
             ' These checks sit inside the loop, so the matching demo1r call runs once for every
             ' token.

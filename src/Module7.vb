@@ -391,7 +391,7 @@ Module Module7
             If icount3 <= 0 Then
                 ' Mode 1 ends once the distance is 10 cm or more, else it runs demo3(7) for 20
                 ' ticks. Modes 2 to 5 repeat their command every 10 ticks and never clear ilebel3
-                ' here.
+                ' here, and while one runs no forward command is sent below.
                 If ilebel3 = 1 Then
                     If value4 >= 10 Then
                         icount3 = 0
@@ -438,7 +438,7 @@ Module Module7
                 con = 7
                 icount0 = 20
             End If
-            If icount0 = 0 Then
+            If icount0 = 0 And ilebel3 = 0 Then
                 demo3(1)
                 con = 1
             End If

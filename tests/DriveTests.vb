@@ -70,11 +70,15 @@ Public Class DriveTests
         Environment.SetEnvironmentVariable("USBIO_AD5", "0")
         Dim f As Form3r1 = OpenDrive("自動走行")
         Run(Sub()
-                ix1 = 0
+                ix1 = 0 : con = 0 : icount3 = 0
                 ilebel3 = 2
                 f.Button1.PerformClick()
             End Sub)
-        Wait(3000)
+        Wait(1500)
+        Run(Sub()
+                ilebel3 = 4 : icount3 = 0
+            End Sub)
+        Wait(1500)
         Dim recorded As Integer() = Nothing
         Run(Sub()
                 f.Timer1.Enabled = False
@@ -82,7 +86,9 @@ Public Class DriveTests
                 f.Button2.PerformClick()
             End Sub)
         Assert.True(recorded.Length > 5)
-        Assert.Contains(1, recorded)
+        ' The way ahead is clear (87 cm), and no forward command cuts into the spoken ones.
+        Assert.DoesNotContain(1, recorded)
+        Assert.Equal({0, 2, 4}, recorded.Distinct().ToArray())
         Dim inverse As New Dictionary(Of Integer, Integer) From {{0, 0}, {1, 2}, {2, 1}, {3, 3}, {4, 6}, {6, 4}, {5, 7}, {7, 5}}
         Dim expected As New List(Of String) From {CStr(recorded.Length - 1)}
         For i = recorded.Length - 1 To 1 Step -1

@@ -30,6 +30,26 @@ Public Class ImageTests
     End Sub
 
     <Fact>
+    Public Sub LargerFramesAndPlainAreasAreMatched()
+        Dim folder As String = Start()
+        Dim frame = Blocks(1)
+        Make.Picture(Path.Combine(folder, "big.bmp"), 400, 300, Function(x, y) If(x < 320 And y < 240, frame(x, y), Color.Navy))
+        Make.Picture(Path.Combine(folder, "plain.bmp"), 400, 300, Function(x, y) Color.Navy)
+        Make.Picture(Path.Combine(folder, "templ.bmp"), 40, 32, Function(x, y) frame(x + 96, y + 64))
+        Make.Picture(Path.Combine(folder, "navy.bmp"), 16, 16, Function(x, y) Color.Navy)
+        Make.Lines(Path.Combine(folder, "g-index.txt"), "1,-1,""templ.bmp"","" """, "2,-1,""navy.bmp"","" """)
+        Make.Lines(Path.Combine(folder, "study.txt"), """0/big.bmp""", """0/plain.bmp""")
+        ' An output size over 320 x 240; the plain frame matches navy.bmp at well over 100 places.
+        Run(Sub()
+                kenshutsu = 0 : kenshutsu1 = 0 : gcou = 0 : iopsw1 = 0 : kuhan1 = 400 : kuhan2 = 300
+            End Sub)
+        Menu("画像認識")
+        Dim text As String = Log()
+        Assert.Contains(folder & "\big.bmp テンプレートtempl.bmp) 認識1個", text)
+        Assert.Matches(Regex.Escape(folder & "\plain.bmp テンプレートnavy.bmp) 認識") & "[1-9]", text)
+    End Sub
+
+    <Fact>
     Public Sub MovingObjectIsCutOut()
         Dim folder As String = Start()
         ' An orange bar stands in every frame; b adds a white square, which has a template.

@@ -18,9 +18,13 @@ Public Class PictureSetTests
         Dim sets As String = Path.Combine(folder, "caltech", "caltech")
         Assert.Equal({"""a-0.bmp""", "0", """c-1.bmp""", "1"}, File.ReadAllLines(Path.Combine(sets, "list.txt")))
         Assert.Equal({"""cats""", """dogs"""}, File.ReadAllLines(Path.Combine(sets, "list1.txt")))
-        Using resized As New Bitmap(Path.Combine(sets, "c-1.bmp")), square As New Bitmap(Path.Combine(folder, "caltech", "caltech1", "c-1.bmp"))
+        Using resized As New Bitmap(Path.Combine(sets, "c-1.bmp")), square As New Bitmap(Path.Combine(folder, "caltech", "caltech1", "c-1.bmp")),
+              wide As New Bitmap(Path.Combine(folder, "caltech", "caltech1", "a-0.bmp"))
             Assert.Equal(New Size(32, 32), resized.Size)
             Assert.Equal(New Size(30, 30), square.Size)
+            ' The middle is kept: five rows off the top of c (30 x 40), five columns off the left of a (40 x 30).
+            Assert.Equal({Colour(0, 5).ToArgb(), Colour(29, 34).ToArgb()}, {square.GetPixel(0, 0).ToArgb(), square.GetPixel(29, 29).ToArgb()})
+            Assert.Equal({Colour(5, 0).ToArgb(), Colour(34, 29).ToArgb()}, {wide.GetPixel(0, 0).ToArgb(), wide.GetPixel(29, 29).ToArgb()})
         End Using
         Assert.Contains("""g-2.bmp削除""", File.ReadAllLines(Path.Combine(folder, "caltech", "caltech1", "deli.txt")))
     End Sub

@@ -10,14 +10,30 @@ Public Class SoundTests
     <Fact>
     Public Sub InformationShowsTheHeader()
         Dim folder As String = Recordings()
-        Answers.Enqueue(Path.Combine(folder, "a.wav"))
+        ' a.wav with a LIST chunk before its fmt chunk and another after its samples.
+        Dim wav As Byte() = File.ReadAllBytes(Path.Combine(folder, "a.wav"))
+        wav = wav.Take(12).Concat(Info("INAM", "a sound")).Concat(wav.Skip(12)).Concat(Info("ICMT", "made today.")).ToArray()
+        BitConverter.GetBytes(wav.Length - 8).CopyTo(wav, 4)
+        File.WriteAllBytes(Path.Combine(folder, "info.wav"), wav)
+        Answers.Enqueue(Path.Combine(folder, "info.wav"))
         Menu("音声ファイル情報")
         Dim text As String = Log()
         Assert.Contains("サンプリング速度(hz)   : 8000", text)
         Assert.Contains("サンプルビット数        : 16", text)
         Assert.Contains("レコード数 　           : 8800", text)
         Assert.Contains("音声ファイル情報が終了しました。", text)
+        ' Its loudest part lies past 5.3 s, beyond the voiceprint's first 350 pixels.
+        Make.Wav(Path.Combine(folder, "late.wav"), 0, 0, 5.6, 1000, 1625, 0.5)
+        Answers.Enqueue(Path.Combine(folder, "late.wav"))
+        Menu("音声ファイル情報")
+        Assert.Contains("音声ファイル情報が終了しました。", Log())
     End Sub
+
+    ' A LIST chunk holding one INFO text of odd length, so that no pad byte follows it.
+    Private Shared Function Info(ByVal id As String, ByVal words As String) As Byte()
+        Dim body As Byte() = Text.Encoding.ASCII.GetBytes("INFO" & id).Concat(BitConverter.GetBytes(words.Length + 1)).Concat(Text.Encoding.ASCII.GetBytes(words & vbNullChar)).ToArray()
+        Return Text.Encoding.ASCII.GetBytes("LIST").Concat(BitConverter.GetBytes(body.Length)).Concat(body).ToArray()
+    End Function
 
     <Fact>
     Public Sub WordsOfARecordingAreFoundInOrderAndCounted()
@@ -31,6 +47,11 @@ Public Class SoundTests
         Answers.Enqueue(Path.Combine(folder, "none.wav"))
         Menu("音声ファイル認識")
         Assert.Contains("音インデックスに該当なし", Log())
+        ' Over 18.75 s the voiceprint is refused, and the program goes on.
+        Make.Wav(Path.Combine(folder, "long.wav"), 0, 0, 19, 1000, 1625, 0.5)
+        Answers.Enqueue(Path.Combine(folder, "long.wav"))
+        Menu("音声ファイル認識")
+        Assert.Contains("warning(draw3r):18.7秒以上等声紋図エラー", Log())
     End Sub
 
     <Fact>

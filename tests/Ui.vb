@@ -176,8 +176,8 @@ Public Module Ui
     End Function
 
     ''' <summary>
-    ''' Runs a step that ends the program (End) or leaves its files open in a process of its own
-    ''' (Main below), and returns what that process printed.
+    ''' Runs a step that ends the program (End) in a process of its own (Main below), and returns
+    ''' what that process printed.
     ''' </summary>
     Public Function Child(ByVal steps As String, ByVal folder As String) As String
         Dim info As New ProcessStartInfo("mono", """" & GetType(Ui).Assembly.Location & """ " & steps & " " & folder) With {.UseShellExecute = False, .RedirectStandardOutput = True}
@@ -191,13 +191,6 @@ Public Module Ui
 
     Function Main(ByVal args As String()) As Integer
         Start(args(1))
-        If args(0) = "toxml" Then
-            Run(Sub() odwm = 0)
-            Menu("音声認識")
-            Run(Sub() OpenForm(Of Form2xx)().XmlToolStripMenuItem1.PerformClick())
-            Console.WriteLine(String.Join(vbLf, Messages))
-            Return 0
-        End If
         ' Form3r2's 設定 with changed fields ends the program.
         Menu("USB-IO設定")
         Run(Sub()

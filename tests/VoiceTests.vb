@@ -8,7 +8,8 @@ Public Class VoiceTests
 
     <Fact>
     Public Sub TypedPhrasesReachTheAnswersThroughTheGrammar()
-        Dim folder As String = Start()
+        ' fspk.exe is handed the working folder, here one with a space in its name.
+        Dim folder As String = Start(Directory.CreateDirectory(Path.Combine(NewFolder(), "voice folder")).FullName)
         Make.Lines(Path.Combine(folder, "o-index.txt"),
                    "1,0,""学校/がっこう"",""#学校です"",0,"" "",0",
                    "2,0,""右/みぎ"",""\右"",0,"" "",0",
@@ -54,10 +55,17 @@ Public Class VoiceTests
 
     <Fact>
     Public Sub GrammarEntryWithoutReadingIsRefused()
-        Dim folder As String = NewFolder()
+        Dim folder As String = Start()
         Make.Lines(Path.Combine(folder, "o-index.txt"), "1,0,""ストップ"",""\停止"",0,"" "",0")
         Make.Lines(Path.Combine(folder, "o-index.xml"), "<GRAMMAR LANGID=""411"">", "</GRAMMAR>")
-        ' toxml's error path leaves its files open, so it runs in a process of its own.
-        Assert.Contains("toxml エラーです。", Child("toxml", folder))
+        Run(Sub() odwm = 0)
+        Dim f As Form2xx = OpenVoice()
+        Run(Sub() f.XmlToolStripMenuItem1.PerformClick())
+        Assert.Contains("toxml エラーです。", Messages)
+        ' With its reading added, the entry is converted on the next try.
+        Make.Lines(Path.Combine(folder, "o-index.txt"), "1,0,""ストップ/すとっぷ"",""\停止"",0,"" "",0")
+        Run(Sub() f.XmlToolStripMenuItem1.PerformClick())
+        Assert.Contains("/ストップ/すとっぷ/ストップ;</P>", File.ReadAllText(Path.Combine(folder, "o-index.tmp")))
+        Run(Sub() f.終了ToolStripMenuItem.PerformClick())
     End Sub
 End Class
