@@ -21,18 +21,11 @@ Module Module3
         ''' </summary>
         <VBFixedString(4)> Public hid As String
     End Structure
-    Structure wav2
-        ''' <summary>
-        ''' A single byte.
-        ''' </summary>
-        <VBFixedString(1)> Public hid2 As String
-    End Structure
 
     Private k1, l1, i1x, k1x As Integer
     Private ic1m As Integer
     Private wavfmt As pcmwaveformat
     Private g1 As wav1
-    Private g2 As wav2
     Private l_wave() As Int16
     Private r_wave() As Int16
     Private g_wave() As Int16
