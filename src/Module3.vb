@@ -399,7 +399,7 @@ u3:
         If i3m = 9 Then
             filename1 = aa1 & "\new.bmp"
             bnew.Save(filename1)
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "画像保存しました。(" & filename1 & ")" & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "画像保存しました。(" & filename1 & ")" & vbCrLf
             xmin1 = xmin1 - 1
             xmax1 = xmax1 + 1
             ymin1 = ymin1 - 1
@@ -500,7 +500,7 @@ p3err:
                         l_wave(i) = wave1(i)
                     Next
                 Else
-                    ftt.TextBox1.Text = ftt.TextBox1.Text + "wraning(onread):音声が８ビットか１６ビットでない。" & Chr(13) & Chr(10)
+                    ftt.TextBox1.Text = ftt.TextBox1.Text + "wraning(onread):音声が８ビットか１６ビットでない。" & vbCrLf
                     GoTo ucl1
                 End If
                 Exit Do
@@ -515,7 +515,7 @@ p3err:
             Exit Sub
         End If
 ERR1:
-        ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onread):音声ファイル（" & filename1 & "）がない等のエラーです。" & Chr(13) & Chr(10)
+        ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onread):音声ファイル（" & filename1 & "）がない等のエラーです。" & vbCrLf
 ucl1:
         FileClose(1)
         ic1 = -1
@@ -595,22 +595,22 @@ R1:
             ftt.TextBox1.Text = "録音方式               : "
             Select Case wavfmt.wf.wformattag
                 Case 1
-                    ftt.TextBox1.Text = ftt.TextBox1.Text + "pcm" & Chr(13) & Chr(10)
+                    ftt.TextBox1.Text = ftt.TextBox1.Text + "pcm" & vbCrLf
                 Case 2
-                    ftt.TextBox1.Text = ftt.TextBox1.Text + "adpcm" & Chr(13) & Chr(10)
+                    ftt.TextBox1.Text = ftt.TextBox1.Text + "adpcm" & vbCrLf
                 Case 50
-                    ftt.TextBox1.Text = ftt.TextBox1.Text + "mpeg" & Chr(13) & Chr(10)
+                    ftt.TextBox1.Text = ftt.TextBox1.Text + "mpeg" & vbCrLf
                 Case Else
-                    ftt.TextBox1.Text = ftt.TextBox1.Text + "その他" & Chr(13) & Chr(10)
+                    ftt.TextBox1.Text = ftt.TextBox1.Text + "その他" & vbCrLf
             End Select
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "チャンネル数　　　　    : " & wavfmt.wf.nchannels & Chr(13) & Chr(10)
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "サンプリング速度(hz)   : " & wavfmt.wf.nsamplespersec & Chr(13) & Chr(10)
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "転送速度(hz)　　　　  : " & wavfmt.wf.navgbytespersec & Chr(13) & Chr(10)
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "データのブロック境界   : " & wavfmt.wf.nblockalign & Chr(13) & Chr(10)
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "サンプルビット数        : " & wavfmt.wbitspersample & Chr(13) & Chr(10)
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "レコード数 　           : " & ic1 & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "チャンネル数　　　　    : " & wavfmt.wf.nchannels & vbCrLf
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "サンプリング速度(hz)   : " & wavfmt.wf.nsamplespersec & vbCrLf
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "転送速度(hz)　　　　  : " & wavfmt.wf.navgbytespersec & vbCrLf
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "データのブロック境界   : " & wavfmt.wf.nblockalign & vbCrLf
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "サンプルビット数        : " & wavfmt.wbitspersample & vbCrLf
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "レコード数 　           : " & ic1 & vbCrLf
             k1 = wavfmt.wbitspersample
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "全長(s)                 :" & (ic1 / (wavfmt.wf.nsamplespersec)) & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "全長(s)                 :" & (ic1 / (wavfmt.wf.nsamplespersec)) & vbCrLf
             ReDim x1x(ic1), y21(ic1), x2(ic1)
             For i = 1 To ic1
                 y21(i) = l_wave(i - 1)
@@ -650,7 +650,7 @@ R1:
                 ' 1600 frames.
                 x1 = (ic1 - y1) / (n - y1)
                 ic3 = System.Math.Floor(x1)
-                If ic3 > 1600 Then ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onseiinf): 声紋分割1600越えた。無視する。" & Chr(13) & Chr(10)
+                If ic3 > 1600 Then ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onseiinf): 声紋分割1600越えた。無視する。" & vbCrLf
                 If ic3 > 1600 Then ic3 = 1600
                 For i2 = 1 To ic3
                     ret = (n - y1) * (i2 - 1) + 1
@@ -677,9 +677,9 @@ R1:
                 Call draw3(ic3, n1, x1x, y21, x2, ic1, wavfmt.wf.nsamplespersec)
             End If
             If ret = 0 Then
-                ftt.TextBox1.Text = ftt.TextBox1.Text + "音声ファイル情報が終了しました。" & Chr(13) & Chr(10)
+                ftt.TextBox1.Text = ftt.TextBox1.Text + "音声ファイル情報が終了しました。" & vbCrLf
             Else
-                ftt.TextBox1.Text = ftt.TextBox1.Text + "音声ファイル情報が終了しました。音の大きさは弱く音声照合に使用できません。" & Chr(13) & Chr(10)
+                ftt.TextBox1.Text = ftt.TextBox1.Text + "音声ファイル情報が終了しました。音の大きさは弱く音声照合に使用できません。" & vbCrLf
             End If
         Else
             GoTo ons0
@@ -769,7 +769,7 @@ ons1:
         kuhan2 = 263
         On Error GoTo av0
         If filename = "" Or filename = " " Then
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "err(kaoken): 原画像ファイルが指定されていない。" & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "err(kaoken): 原画像ファイルが指定されていない。" & vbCrLf
             GoTo maz0
         End If
         filename5 = filename
@@ -796,7 +796,7 @@ ons1:
             Next
         Next
         If pn < 320 Or pn1 < 240 Then
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(kaoken): 画像が320x240より小さいので画像認識できません。" & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(kaoken): 画像が320x240より小さいので画像認識できません。" & vbCrLf
             Exit Sub
         End If
         ic1 = 5
@@ -865,7 +865,7 @@ ons1:
                                 ' At most 100 matches are kept, and w9 has room for indexes
                                 ' 1..100.
                                 If i5m > 100 Then
-                                    ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei10r)：照合個数が１００個以上は無視" & Chr(13) & Chr(10)
+                                    ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei10r)：照合個数が１００個以上は無視" & vbCrLf
                                     i5m = 100
                                     GoTo iv1
                                 End If
@@ -912,13 +912,13 @@ iv1:        FileClose(2)
                 km(1) = 1
             Else
                 i1 = 0
-                ftt.TextBox1.Text = ftt.TextBox1.Text + "音インデックスに該当なし" & Chr(13) & Chr(10)
+                ftt.TextBox1.Text = ftt.TextBox1.Text + "音インデックスに該当なし" & vbCrLf
             End If
             wvoice1 = ""
             For i = 1 To i1
                 wvoice1 = wvoice1 + " " + aaa5(km(i))
             Next
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "音認識 (" & filename5 & ") " & wvoice1 & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "音認識 (" & filename5 & ") " & wvoice1 & vbCrLf
             Erase g_wave
             If i1 = 0 Then GoTo maz1
             ' Rewrites the whole index once per group: it is copied to o-index.bak, read back, and
@@ -952,7 +952,7 @@ iv1:        FileClose(2)
         End If
         GoTo maz0
 av0:
-        ftt.TextBox1.Text = ftt.TextBox1.Text + "自動音認識(onsei10r)：インデックス(" & aa1 & "\o-index.txt)不良等のエラーです。" & Chr(13) & Chr(10)
+        ftt.TextBox1.Text = ftt.TextBox1.Text + "自動音認識(onsei10r)：インデックス(" & aa1 & "\o-index.txt)不良等のエラーです。" & vbCrLf
 maz0:   FileClose(2)
 ' i2mm is set to 999 on every exit through these labels.
 maz1:   i2mm = 999
@@ -978,7 +978,7 @@ maz1:   i2mm = 999
             ' A recording whose every sample lies strictly inside plus or minus odwm is treated as
             ' silent and skipped.
             If x1 < odwm And y1 > -odwm Then
-                ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(SEIMON):" & filename1 & " 無音のため無視する。" & Chr(13) & Chr(10)
+                ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(SEIMON):" & filename1 & " 無音のため無視する。" & vbCrLf
                 GoTo onst
             End If
             ReDim x1x(ic1), y21(ic1), x2(ic1)
@@ -990,7 +990,7 @@ maz1:   i2mm = 999
             ' Counts the whole frames. For 44100 samples, (44100 - 20) / 236 = 186.7 gives 186
             ' frames, and the last frame ends at sample index 43915, inside the buffer.
             ic3 = System.Math.Floor(y1)
-            If ic3 > 1200 Then ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(SEIMON): 声紋分割1200越えた。無視する。" & Chr(13) & Chr(10)
+            If ic3 > 1200 Then ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(SEIMON): 声紋分割1200越えた。無視する。" & vbCrLf
             ' At most 1200 frames are kept, and any later audio is dropped.
             If ic3 > 1200 Then ic3 = 1200
             n1 = n / 2
@@ -1022,7 +1022,7 @@ maz1:   i2mm = 999
             GoTo onst
         End If
         GoTo onse
-onsr:   ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(SEIMON):" & filename1 & " 声紋不良" & Chr(13) & Chr(10)
+onsr:   ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(SEIMON):" & filename1 & " 声紋不良" & vbCrLf
 onst:
         ret = 1
 onse:
@@ -1247,11 +1247,11 @@ p3errr:
         If ic1 = -1 Then GoTo ce1
         ' A template with a different sampling rate or bit depth is counted as no match.
         If i1x <> wavfmt.wf.nsamplespersec Then
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):原音声とテンプ音声のサンプリング速度が異なる。" & i1x & " " & wavfmt.wf.nsamplespersec & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):原音声とテンプ音声のサンプリング速度が異なる。" & i1x & " " & wavfmt.wf.nsamplespersec & vbCrLf
             GoTo ce1
         End If
         If k1x <> wavfmt.wbitspersample Then
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):原音声とテンプ音声のサンプルビット数が異なる。" & k1x & " " & wavfmt.wbitspersample & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):原音声とテンプ音声のサンプルビット数が異なる。" & k1x & " " & wavfmt.wbitspersample & vbCrLf
             GoTo ce1
         End If
         ReDim t_wave(ic1)
@@ -1277,7 +1277,7 @@ p3errr:
             Call draw(m1 / 2, x, y, t, wavfmt.wf.nsamplespersec, 1)
         End If
         If wm(15) > ic1m Then
-            ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):信号数オーバー" & Chr(13) & Chr(10)
+            ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):信号数オーバー" & vbCrLf
             GoTo ce1
         End If
         ReDim r_wave(ic1m)
@@ -1327,7 +1327,7 @@ p3errr:
         h = 2 * wm(20) / (pninte)
         If h <= ohan Then GoTo ce5 Else GoTo ce1
 cer:
-        ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):ファイルエラー等で音声認識ができません。" & Chr(13) & Chr(10)
+        ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):ファイルエラー等で音声認識ができません。" & vbCrLf
         i2m = 999
         GoTo ce5
 ce1:    i2m = 1
