@@ -200,7 +200,7 @@ Module Module0
                 GoTo L0
             End Try
             filename4 = filename
-            call kaoken0()
+            Call kaoken0()
             If i2mm = 999 Then GoTo L1
 L0:
             timerx(1)
@@ -239,9 +239,9 @@ L3:
         ' scale of 1.
         If sa11.Width < 320 Or sa11.Height < 240 Then
             kuhan1 = sa11.Width : kuhan2 = sa11.Height
-            call shuku()
+            Call shuku()
         Else
-            call shuku()
+            Call shuku()
         End If
         sa11.Dispose()
         Call meido()
@@ -249,8 +249,8 @@ L3:
         If ret = 1 Then GoTo L2
         If kenshutsu1 = 1 Then
             ic1 = 5
-            call senei()
-            call doutai0()
+            Call senei()
+            Call doutai0()
         End If
         If j3 = 1 Then
             ic1 = 5
@@ -316,7 +316,7 @@ L19:
                         Else
                             ghan = 0.64
                         End If
-                        call kaoken(0)
+                        Call kaoken(0)
                         If gcou = 0 Then
                             ftt.TextBox1.Text = ftt.TextBox1.Text & "画像認識(録画 " & filename & " テンプレート" & aaa1x & ") 認識" & i2 & "個" & vbCrLf
                         Else
@@ -449,7 +449,7 @@ L1:
                 km1(l1, l) = 0
             Next l
         Next l1
-        call ghenkanx(1)
+        Call ghenkanx(1)
         If ret = 1 Then GoTo L1
         pn = wm(18) : pn1 = wm(19)
         w(0) = 1
@@ -464,7 +464,7 @@ L1:
                 ' plane 1 uses plane 5.
                 k1 = l1 + l * (i3 + 1)
                 v1 = w(l1) : v2 = v1
-                call shuku1x()
+                Call shuku1x()
                 ' w(8+l1) = 1 marks a scale whose template could not be built. That scale is then
                 ' skipped with gimgx(l1,0) = -2.
                 If ret = 1 Then w(8 + l1) = 1
