@@ -8,7 +8,7 @@ Public Class Form3r2
         Dim rt As Long
         rt = io.openDevice()
         If (rt <= 0) Then
-            MsgBox(("製品が見つかりません。終了"))
+            MsgBox("製品が見つかりません。終了")
             End
         End If
         io.getProperty(pt, 0)
@@ -123,7 +123,7 @@ Public Class Form3r2
         If (chkCntr2.Checked = True) Then pt.Cntr2 = 1
         pt.Cntr2 += (cmbCh2PS.SelectedIndex << 4)
         io.wrtProperty(pt, 0)
-        MsgBox(("設定完了! デバイスを抜挿してください。"))
+        MsgBox("設定完了! デバイスを抜挿してください。")
         End
     End Sub
 

@@ -577,7 +577,7 @@ L7:
             Next j1
             i2 = 0
             For j1 = 1 To km1(l1, 0)
-                If (rimg(0, j1)) = 1 Then
+                If rimg(0, j1) = 1 Then
                     i2 = i2 + 1
                     k1mm(l1, 0, i2) = k1mm(l1, 0, j1)
                     yimg3(0, i2, l1) = yimg3(0, j1, l1)
@@ -609,7 +609,7 @@ L8:
         For l1 = 0 To i3
             i2 = 0
             For j1 = 1 To km1(l1, 0)
-                If (rimg(l1, j1)) = 1 Then
+                If rimg(l1, j1) = 1 Then
                     i2 = i2 + 1
                     k1mm(l1, 0, i2) = k1mm(l1, 0, j1)
                     yimg3(0, i2, l1) = yimg3(0, j1, l1)
@@ -947,7 +947,7 @@ L0:
         Next
     End Sub
     Public Sub pset(x As Integer, y As Integer, c As Color)
-        ftt.PictureBox2.CreateGraphics().FillRectangle((New SolidBrush(c)), x, y, 1, 1)
+        ftt.PictureBox2.CreateGraphics().FillRectangle(New SolidBrush(c), x, y, 1, 1)
     End Sub
 
     ''' <summary>
@@ -1126,7 +1126,7 @@ L2:
             j1 = j1 + 1
             ' j1 is always 0 here, so the crop is named "<frame>+0.bmp". An existing file is not
             ' overwritten.
-            filename1 = aa1 & "\tmp\" & Mid(filename, j2 + 1, Len(filename) - j2 - 4) & "+" & CStr(j1) & ".bmp"
+            filename1 = aa1 & "\tmp\" & Mid(filename, j2 + 1, Len(filename) - j2 - 4) & "+" & j1 & ".bmp"
             If System.IO.File.Exists(filename1) = False Then sa.Save(filename1)
             sa.Dispose()
             i2x = 1

@@ -106,8 +106,8 @@ Module Module3
             x1x = 10
             y1x = 10 + (i - 1) * 64
             g.DrawLine(rp1, x1x, y0 - y1x, x1x + 320, y0 - y1x)
-            If i = 1 Then g.DrawString(Str((dy)), mincho1, brush1, 10, y0 - y1x)
-            If i = 6 Then g.DrawString(Str((cofx)), mincho1, brush1, 10, y0 - y1x)
+            If i = 1 Then g.DrawString(Str(dy), mincho1, brush1, 10, y0 - y1x)
+            If i = 6 Then g.DrawString(Str(cofx), mincho1, brush1, 10, y0 - y1x)
         Next
         g.DrawString(filename1, mincho1, brush1, 20, y0 - 340)
         For i = 2 To n
@@ -705,7 +705,7 @@ ons1:
         Dim ur, ui, s, wr, wi, tr, ti As Single
 
         'FFTデータ数(2の累乗)のチェック
-        r = CInt(System.Math.Log10(CSng(n)) / System.Math.Log10(2))
+        r = CInt(System.Math.Log10(n) / System.Math.Log10(2))
         n = CInt(2 ^ r)
         nh = n
         ' Twiddle step for the first stage. It doubles after each stage because each stage halves
@@ -1324,7 +1324,7 @@ p3errr:
             wm(20) = System.Math.Abs(s(i) - t(i)) + wm(20)
         Next
         ' Mean absolute difference in dB over pninte / 2 points. A match needs h <= ohan.
-        h = 2 * wm(20) / (pninte)
+        h = 2 * wm(20) / pninte
         If h <= ohan Then GoTo ce5 Else GoTo ce1
 cer:
         ftt.TextBox1.Text = ftt.TextBox1.Text + "warning(onsei1r):ファイルエラー等で音声認識ができません。" & vbCrLf
@@ -1364,7 +1364,7 @@ ce5:
 
     Public Sub cesrm(ByVal x() As Single, ByVal y() As Single, ByVal n As Integer)
         Dim r, m, j As Integer, t As Single
-        r = CInt(System.Math.Log10(CSng(n)) / System.Math.Log10(2))
+        r = CInt(System.Math.Log10(n) / System.Math.Log10(2))
         n = 2 ^ r
         m = CInt(n / 2)
         FFT0(x, y, n, -1)
@@ -1389,7 +1389,7 @@ ce5:
     Public Sub cewd(ByVal x() As Single, ByVal y() As Single, ByVal n As Integer, ByVal m As Integer)
         Dim t As Single
         Dim i, nh As Integer
-        l = CInt(System.Math.Log10(CSng(n)) / System.Math.Log10(2))
+        l = CInt(System.Math.Log10(n) / System.Math.Log10(2))
         n = 2 ^ l
         nh = CInt(n / 2)
         ' Zeroes every coefficient above order m before transforming back to the envelope.
