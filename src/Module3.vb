@@ -256,7 +256,7 @@ ERR1:
         g.Clear(Color.White)
         For x1 = 0 To pninte - 1
             For y1 = 0 To pn1inte - 1
-                bnew.SetPixel(x1, y1, System.Drawing.Color.FromArgb(255, 255, 255))
+                bnew.SetPixel(x1, y1, Color.White)
             Next
         Next
 
@@ -419,7 +419,7 @@ u3:
                             If flevc.R = 255 And flevc.G = 255 And flevc.B = 255 Then
                                 bnew1.SetPixel(i, j, flevc)
                             Else
-                                bnew1.SetPixel(i, j, System.Drawing.Color.FromArgb(0, 0, 0))
+                                bnew1.SetPixel(i, j, Color.Black)
                             End If
                         End If
                     Next
@@ -1195,9 +1195,9 @@ u3:
                     If x1 >= xmin1 And x1 <= xmax1 Then
                         i = i + 1
                         If gimg(x1, y1) = 255 Then
-                            bnew1.SetPixel(i, j, System.Drawing.Color.FromArgb(255, 255, 255))
+                            bnew1.SetPixel(i, j, Color.White)
                         Else
-                            bnew1.SetPixel(i, j, System.Drawing.Color.FromArgb(0, 0, 0))
+                            bnew1.SetPixel(i, j, Color.Black)
                         End If
                     End If
                 Next
