@@ -25,74 +25,74 @@ Module Module5
         For c = 0 To UBound(token)
             aaa3 = token(c)
             ' Takes the token without its one-character marker; an empty token gives "".
-            Module0.filenamez = Mid(aaa3, 2)
+            filenamez = Mid(aaa3, 2)
 
             ' These checks sit inside the loop, so the matching demo1r call runs once for every
             ' token.
             If word1 = "今日は" Then
-                Module7.demo1r(1)
+                demo1r(1)
             End If
             If word1 = "分かりません" Then
-                Module7.demo1r(2)
+                demo1r(2)
             End If
             If word1 = "分かります" Then
-                Module7.demo1r(3)
+                demo1r(3)
             End If
             If word1 = "はい" Then
-                Module7.demo1r(4)
+                demo1r(4)
             End If
             If word1 = "いいえ" Then
-                Module7.demo1r(5)
+                demo1r(5)
             End If
             If word1 = "有難う" Then
-                Module7.demo1r(6)
+                demo1r(6)
             End If
             If word1 = "助けて" Then
-                Module7.demo1r(7)
+                demo1r(7)
             End If
             If word1 = "なんでやねん" Then
-                Module7.demo1r(8)
+                demo1r(8)
             End If
             If word1 = "さよなら" Then
-                Module7.demo1r(9)
+                demo1r(9)
             End If
 
             If Mid(aaa3, 1, 1) <> "*" Then
                 If Mid(aaa3, 1, 1) = "/" Then
-                    playsound(Module0.filenamez)
+                    playsound(filenamez)
                 ElseIf Mid(aaa3, 1, 1) = "\" Then
-                    Module0.n = 0
-                    If Module0.n = 0 Then
+                    n = 0
+                    If n = 0 Then
                         If word1 = "歩く" Or word1 = "前に進んで" Or word1 = "前" Then
-                            Module7.ilebel3 = 1
+                            ilebel3 = 1
                         ElseIf word1 = "さがって" Or word1 = "後" Then
-                            Module7.ilebel3 = 2
+                            ilebel3 = 2
                         ElseIf word1 = "ストップ" Then
-                            Module7.ilebel3 = 3
+                            ilebel3 = 3
                         ElseIf word1 = "右" Or word1 = "右向いて" Then
-                            Module7.ilebel3 = 4
+                            ilebel3 = 4
                         ElseIf word1 = "左" Or word1 = "左向いて" Then
-                            Module7.ilebel3 = 5
+                            ilebel3 = 5
                         ElseIf word1 = "上" Then
-                            Module7.ilebel3 = 4
-                            Module7.ue(15)
-                            Module7.mae(15)
+                            ilebel3 = 4
+                            ue(15)
+                            mae(15)
                         ElseIf word1 = "下" Then
-                            Module7.ilebel3 = 5
-                            Module7.mae(15)
-                            Module7.ue(15)
+                            ilebel3 = 5
+                            mae(15)
+                            ue(15)
                         End If
                     End If
                 ElseIf Mid(aaa3, 1, 1) = "#" Then
-                    Module0.Computer.Speak(Module0.filenamez)
-                    Module0.ftt.TextBox3.Text = " 音声応答：" & Module0.filenamez
+                    Computer.Speak(filenamez)
+                    ftt.TextBox3.Text = " 音声応答：" & filenamez
                 End If
             End If
         Next
 
         Exit Sub
 L0:
-        MsgBox("outouエラーです" & Module0.n, MsgBoxStyle.OkOnly, Nothing)
+        MsgBox("outouエラーです" & n, MsgBoxStyle.OkOnly, Nothing)
     End Sub
 
     Public Sub playsound(ByVal waveFile As String)
@@ -101,13 +101,13 @@ L0:
         waveFile = Replace(waveFile, """", "")
         ' The full quoted path also names the MCI device, so StopSound must get the same file name
         ' to close it. Return codes are ignored.
-        mciSendString("open """ & Module0.aa1 & "\" & waveFile & """", "", 0, 0)
-        mciSendString("play """ & Module0.aa1 & "\" & waveFile & """", "", 0, 0)
+        mciSendString("open """ & aa1 & "\" & waveFile & """", "", 0, 0)
+        mciSendString("play """ & aa1 & "\" & waveFile & """", "", 0, 0)
     End Sub
 
     Public Sub StopSound(ByVal waveFile As String)
         waveFile = Replace(waveFile, """", "")
-        mciSendString("close """ & Module0.aa1 & "\" & waveFile & """", "", 0, 0)
+        mciSendString("close """ & aa1 & "\" & waveFile & """", "", 0, 0)
     End Sub
 
     Public Class SKSpeechEventArgs
