@@ -82,7 +82,7 @@ err00:
         Me.Dispose()
     End Sub
 
-    Private Sub Form1x_Load1(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form1x_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = "付属ファイルコピー"
         Label1.Text = "コピー元ディレクトリー（解凍先ディレクトリー）"
         Label3.Text = "コピー先ディレクトリー（使用ディレクトリー） "

@@ -13,7 +13,7 @@ Public Class Form2xx
     Dim aaa4 As String
 
 
-    Private Sub Form2x_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form2xx_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' odwm makes this form an on/off switch: the second open sets it back to 0, disposes the
         ' form and logs the stop instead of starting a recognizer.
         If odwm = 1 Then

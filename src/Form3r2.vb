@@ -4,7 +4,7 @@ Public Class Form3r2
     Private io As New ioCtl
     Private pt As ioCtl.ST_CTL_PROPERTY
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form3r2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim rt As Long
         rt = io.openDevice()
         If (rt <= 0) Then
@@ -127,7 +127,7 @@ Public Class Form3r2
         End
     End Sub
 
-    Private Sub Form1_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+    Private Sub Form3r2_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
         io.closeDevice()
     End Sub
 
