@@ -1,4 +1,3 @@
-Imports System.Speech
 Imports System.Threading
 
 ''' <summary>

@@ -1,10 +1,5 @@
-Imports WindowsApplication1
 Imports System.Runtime.InteropServices
-Imports System.Runtime.CompilerServices
-Imports System.Security.Permissions
 
-Imports System.ComponentModel
-Imports System.ComponentModel.Design
 Namespace Global.SpeechLib
     ''' <summary>
     ''' TypeIdentifier lets this local declaration stand in for the SpeechLib interface with this
