@@ -879,8 +879,6 @@ ons1:
                 End If
             Loop
 iv1:        FileClose(2)
-            For i = 1 To i5m
-            Next
             ' Groups the matches. Walking the order in x1m, each unassigned match starts a new
             ' group and takes every later unassigned match whose w8 is within 10 of it.
             If i5m > 1 Then
